@@ -62,7 +62,7 @@ Partial Class login
 
 
         Catch ex As Exception
-            Response.Write("<!--" & ex.Message.ToString & "-->")
+            Throw
         End Try
     End Sub
 
@@ -106,7 +106,9 @@ Partial Class login
             closeconn()
             db_exec = tmp_int
         Catch ex As Exception
-
+            Throw
+        Finally
+            closeconn()
         End Try
     End Function
     Public Function db_exec_scalar(ByVal query As String) As Object
@@ -117,6 +119,7 @@ Partial Class login
             closeconn()
             db_exec_scalar = tmp_obj
         Catch ex As Exception
+            Throw
         Finally
             closeconn()
         End Try
@@ -127,7 +130,7 @@ Partial Class login
             comm.CommandText = query
             dr = comm.ExecuteReader()
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -137,7 +140,7 @@ Partial Class login
             da.SelectCommand = comm
             da.Fill(dt)
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class
