@@ -20,7 +20,6 @@ Partial Class login
             sql(2) = " SELECT * FROM voter_master WHERE voter_user_name=? AND voter_pin=? AND deleted=0"
 
             Session("admin_logged_in") = "0"
-            Dim l_mesg As Int16 = 0
             If (Request.Form.Item("action") = "login") Then
                 If Request.Form.Item("admin_type") = "1" Then
                     Dim temp_dt As New DataTable
