@@ -4,12 +4,10 @@ Imports System.Data.OleDb
 Partial Class login
     Inherits System.Web.UI.Page
     Protected mesg_out As String
-    Dim tmp_obj As Object
     Dim conn As OleDbConnection
     Dim comm As OleDbCommand
     Dim dr As OleDbDataReader
     Dim da As OleDbDataAdapter
-    Dim tmp_int As Integer
     Dim cs As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" + Server.MapPath("voting.mdb") + ";"
 
 
@@ -101,9 +99,8 @@ Partial Class login
         Try
             openconn()
             comm.CommandText = query
-            tmp_int = comm.ExecuteNonQuery()
+            db_exec = comm.ExecuteNonQuery()
             closeconn()
-            db_exec = tmp_int
         Catch ex As Exception
             Throw
         Finally
@@ -114,9 +111,8 @@ Partial Class login
         Try
             openconn()
             comm.CommandText = query
-            tmp_obj = comm.ExecuteScalar()
+            db_exec_scalar = comm.ExecuteScalar()
             closeconn()
-            db_exec_scalar = tmp_obj
         Catch ex As Exception
             Throw
         Finally
